@@ -1,0 +1,35 @@
+-- 部門マスタリストのスキーマ: 分類, 部門, 印刷連番
+CREATE TABLE BUNRUI (
+    CD integer PRIMARY KEY,
+    NM varchar(40) NOT NULL
+);
+
+CREATE TABLE BUMON (
+    CD integer PRIMARY KEY,
+    NM varchar(40) NOT NULL,
+    KANA varchar(40) NOT NULL DEFAULT '',
+    GRUP integer NOT NULL REFERENCES BUNRUI,
+    BKUBN1 integer NOT NULL DEFAULT 0,
+    BKUBN2 integer NOT NULL DEFAULT 0,
+    ZKUBN integer NOT NULL DEFAULT 0,
+    MKUBN integer NOT NULL DEFAULT 0,
+    GENKARITU numeric(5,2) NOT NULL DEFAULT 0,
+    IKUBN integer NOT NULL DEFAULT 0,
+    SYOKA integer NOT NULL DEFAULT 0,
+    ISIIRE integer NOT NULL DEFAULT 0,
+    KRRKI integer NOT NULL DEFAULT 0,
+    KYKF integer NOT NULL DEFAULT 0,
+    PBAISU integer NOT NULL DEFAULT 0,
+    URITAX integer NOT NULL DEFAULT 0,
+    SIRTAX integer NOT NULL DEFAULT 0,
+    TAXNO integer NOT NULL DEFAULT 0,
+    NBRITU numeric(5,2) NOT NULL DEFAULT 0,
+    NBSDATE integer NOT NULL DEFAULT 0,   -- yyyymmdd
+    NBEDATE integer NOT NULL DEFAULT 0,   -- yyyymmdd
+    NKUBN1 integer NOT NULL DEFAULT 0,
+    NKUBN2 integer NOT NULL DEFAULT 0,
+    ZONE integer NOT NULL DEFAULT 0,
+    MENKUBN integer NOT NULL DEFAULT 0
+);
+
+CREATE SEQUENCE PRINTSEQ MINVALUE 1 MAXVALUE 999 CYCLE;
