@@ -305,7 +305,7 @@ Public Class RptBumon_Out
 
     End Sub
 
-    Private Sub RptBumon_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
+    Private Sub RptBumon_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
 
         Dim nyColumnCount As Integer = gDBTable.Columns.Count()
         Dim nyCnt As Integer = 0
