@@ -307,9 +307,6 @@ Public Class RptBumon_Out
 
     Private Sub RptBumon_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
 
-        Dim nyColumnCount As Integer = gDBTable.Columns.Count()
-        Dim nyCnt As Integer = 0
-
         ' This is the only end-of-data test. If the table is empty, the first fetch ends the
         ' report with no detail rows. mintI is never reset, so running the same instance a second
         ' time prints no rows; create a new report for each run.
