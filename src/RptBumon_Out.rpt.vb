@@ -6,7 +6,7 @@ Public Class RptBumon_Out
     Inherits DataDynamics.ActiveReports.ActiveReport
 
     Private mintI As Integer
-    Private i As Integer = 1
+    Private mintDetailNo As Integer = 1
     Private mintGyo As Integer
     Private mintDataMax As Integer
     ''' <summary>
@@ -375,14 +375,14 @@ Public Class RptBumon_Out
         ' its group node. This reads the label text, which holds the current row only because
         ' Format runs after the row's fields are bound.
         Detail.AddBookmark("(" + lblGRUP.Text() + ")" + lblGRUPNm.Text() + "\(" + lblCD.Text() + ")" + lblNM1.Text())
-        ' i starts at 1, so the first row is plain and every second row is grey. The counter is
+        ' mintDetailNo starts at 1, so the first row is plain and every second row is grey. The counter is
         ' never reset, so the banding runs on across page and group breaks rather than restarting.
-        If i Mod 2 = 0 Then
+        If mintDetailNo Mod 2 = 0 Then
             Detail.BackColor = Color.Gainsboro
         Else
             Detail.BackColor = Color.Empty
         End If
-        i += 1
+        mintDetailNo += 1
     End Sub
 
 End Class
